@@ -231,6 +231,7 @@ Partial Class frmDayComp
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.PictureBox1)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmDayComp"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "日別損益集計"

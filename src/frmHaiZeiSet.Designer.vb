@@ -72,6 +72,7 @@ Partial Class frmHaiZeiSet
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmHaiZeiSet"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "配当金税率設定"

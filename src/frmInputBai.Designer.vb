@@ -120,6 +120,7 @@ Partial Class frmInputBai
         Me.Controls.Add(Me.dbgUri)
         Me.Controls.Add(Me.dbgKai)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmInputBai"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "売買データ入力"

@@ -107,6 +107,7 @@ Partial Class frmInputHai
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmInputHai"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "配当金データ入力"

@@ -68,6 +68,7 @@ Partial Public Class frmJouZeiSet
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmJouZeiSet"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "譲渡税率設定"

@@ -225,6 +225,7 @@ Partial Class frmMeiComp
         Me.Controls.Add(Me.txt期間自)
         Me.Controls.Add(Me.PictureBox1)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmMeiComp"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "銘柄別損益集計"

@@ -81,6 +81,7 @@ Partial Class frmMeigaraSet
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmMeigaraSet"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "銘柄マスタ"

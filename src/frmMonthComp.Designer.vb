@@ -227,6 +227,7 @@ Partial Class frmMonthComp
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.PictureBox1)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmMonthComp"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "月別損益集計"

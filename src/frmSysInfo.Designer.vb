@@ -154,6 +154,7 @@ Partial Class frmSysInfo
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmSysInfo"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "システム情報"

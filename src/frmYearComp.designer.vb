@@ -279,6 +279,7 @@
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.PictureBox1)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Menu = Me.MainMenu1
         Me.Name = "frmYearComp"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "年別損益集計"

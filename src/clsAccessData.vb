@@ -1,0 +1,35 @@
+''' <summary>
+''' The program's access to its data file. Every caller gets a new, closed connection or a
+''' filled data set; each member opens and closes its own connection.
+''' </summary>
+Module clsAccessData
+
+    Public Function getSqlConn() As OleDb.OleDbConnection
+        Return New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _
+            IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "kabu.mdb"))
+    End Function
+
+    Public Function selectBySQL(ByVal sql As String, ByVal tableName As String) As DataSet
+        Dim ds As New DataSet
+        Dim da As New OleDb.OleDbDataAdapter(sql, getSqlConn())
+        Try
+            da.Fill(ds, tableName)
+        Finally
+            da.SelectCommand.Connection.Close()
+            da.Dispose()
+        End Try
+        Return ds
+    End Function
+
+    Public Sub executeBySQL(ByVal sql As String)
+        Dim cn As OleDb.OleDbConnection = getSqlConn()
+        Try
+            cn.Open()
+            Dim cm As New OleDb.OleDbCommand(sql, cn)
+            cm.ExecuteNonQuery()
+        Finally
+            cn.Close()
+        End Try
+    End Sub
+
+End Module
