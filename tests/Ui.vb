@@ -1,0 +1,84 @@
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the program's forms as a user does, on a fresh data file: answers every message box
+''' (Yes, or the answer set) and keeps its text, and hands every other open form to OnForm.
+''' </summary>
+Public Class Ui
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Public Answer As DialogResult = DialogResult.Yes
+    Public OnForm As Action(Of Form)
+    Private WithEvents Ticker As New Timer With {.Interval = 20}
+
+    Public Sub New()
+        IO.File.Delete(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "kabu.mdb"))
+        Ticker.Start()
+    End Sub
+
+    Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
+        For Each f As Form In New ArrayList(Application.OpenForms)
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim text As String = ""
+                For Each field As FieldInfo In f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+                    If field.FieldType Is GetType(String) Then text &= CStr(field.GetValue(f)) & vbLf
+                Next
+                Messages.Add(text)
+                f.DialogResult = Answer
+            ElseIf OnForm IsNot Nothing Then
+                OnForm(f)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Shows a new form of the type and lets its Load run.</summary>
+    Public Function Open(Of T As {Form, New})() As T
+        Dim f As New T
+        f.Show()
+        Pump()
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Moves to the cell (CurrentCellChanged runs) and sets its value, as a user types it. On the
+    ''' grid's new-row line the row is started first, as the grid does when typing begins there.
+    ''' </summary>
+    Public Shared Sub SetCell(ByVal grid As DataGrid, ByVal row As Integer, ByVal col As Integer, ByVal value As Object)
+        grid.Focus()
+        grid.CurrentCell = New DataGridCell(row, col)
+        Pump()
+        Dim cm As CurrencyManager = CType(grid.BindingContext(grid.DataSource, grid.DataMember), CurrencyManager)
+        If row >= cm.Count Then cm.AddNew()
+        grid(row, col) = value
+        Pump()
+    End Sub
+
+    ''' <summary>Moves to the cell, so that the one left is computed.</summary>
+    Public Shared Sub MoveTo(ByVal grid As DataGrid, ByVal row As Integer, ByVal col As Integer)
+        grid.CurrentCell = New DataGridCell(row, col)
+        Pump()
+    End Sub
+
+    Public Shared Sub Pump()
+        For i As Integer = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
+    ''' <summary>Rows of a query on the data file, through the program's own data access.</summary>
+    Public Shared Function Rows(ByVal sql As String) As DataRowCollection
+        Return selectBySQL(sql, "t").Tables("t").Rows
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In New ArrayList(Application.OpenForms)
+            f.Dispose()
+        Next
+        Ticker.Dispose()
+    End Sub
+
+End Class
