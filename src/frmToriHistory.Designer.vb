@@ -44,6 +44,8 @@ Option Explicit On
         Me.dbgToriHistory.ReadOnly = True
         Me.dbgToriHistory.Size = New System.Drawing.Size(888, 576)
         Me.dbgToriHistory.TabIndex = 0
+        ' Not focused on opening: Mono's DataGrid fails to enter an empty read-only grid.
+        Me.dbgToriHistory.TabStop = False
         '
         'frmToriHistory
         '

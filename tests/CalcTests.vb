@@ -29,4 +29,21 @@ Public Class CalcTests
         Assert.Equal(8900D, dt.Rows(2)("譲渡損益"))
     End Sub
 
+    ''' <summary>
+    ''' The shipped transfer tax rates: 15% and 5% from 2014/01/01, 7% and 3% before; a loss is
+    ''' not taxed.
+    ''' </summary>
+    <Fact>
+    Public Sub TransferTaxTakesTheRateOfTheTradeDate()
+        Using New Ui
+            Dim income, resident As Decimal
+            TransTaxComp(#6/3/2024#, 100000D, income, resident)
+            Assert.Equal({15000D, 5000D}, {income, resident})
+            TransTaxComp(#6/3/2013#, 100000D, income, resident)
+            Assert.Equal({7000D, 3000D}, {income, resident})
+            TransTaxComp(#6/3/2024#, -100000D, income, resident)
+            Assert.Equal({0D, 0D}, {income, resident})
+        End Using
+    End Sub
+
 End Class
