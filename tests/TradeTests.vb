@@ -19,34 +19,147 @@ Public Class TradeTests
         Ui.MoveTo(f.dbgUri, row, 15)
     End Sub
 
+    ''' <summary>Two codes bought, 7203 also sold; saved on close.</summary>
+    Friend Shared Sub EnterTrades(ByVal ui As Ui)
+        Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+        EnterBuy(f, 0, #6/3/2024#, "7203", 100, 1500D, 1050D)
+        EnterBuy(f, 1, #6/10/2024#, "6758", 200, 3000D, 1050D)
+        EnterSell(f, 0, #7/1/2024#, "7203", 100, 1800D, 1050D)
+        f.Close()
+    End Sub
+
     <Fact>
-    Public Sub BuyThenSellAreComputedAndSaved()
+    Public Sub BuyAndSellAreComputedSavedAndShownAgain()
         Using ui As New Ui
             Dim f As frmInputBai = ui.Open(Of frmInputBai)()
             EnterBuy(f, 0, #6/3/2024#, "7203", 100, 1500D, 1050D)
             Assert.Equal("トヨタ自動車", f.dbgKai(0, 2))
             Assert.Equal(150000D, f.dbgKai(0, 9))
             Assert.Equal(151050D, f.dbgKai(0, 6))
+            Assert.Contains("7203" & vbTab & "トヨタ自動車", f.lstMei.Items.Cast(Of String))
             EnterSell(f, 0, #7/1/2024#, "7203", 100, 1800D, 1050D)
             f.Close()
 
-            Dim rows As DataRowCollection = Ui.Rows("SELECT * FROM 売買データ ORDER BY ID")
-            For Each m In ui.Messages : Console.WriteLine("MSG " & m) : Next
-            For Each r As DataRow In rows : Console.WriteLine(String.Join(",", r.ItemArray)) : Next
+            Dim rows As DataRowCollection = Ui.Table("売買データ").Rows
             Assert.Equal(2, rows.Count)
             Assert.Equal(0, rows(0)("区分"))
             Assert.Equal(151050D, rows(0)("金額"))
             Dim sell As DataRow = rows(1)
             Assert.Equal(1, sell("区分"))
-            Assert.Equal(178950D, sell("金額"))
-            Assert.Equal(1511D, sell("取得単価"))
-            Assert.Equal(151050D, sell("取得価額"))
-            Assert.Equal(27900D, sell("譲渡損益"))
-            Assert.Equal(4185D, sell("所得税"))
-            Assert.Equal(1395D, sell("住民税"))
-            Assert.Equal(22320D, sell("実損益"))
+            Assert.Equal({180000D, 178950D, 1511D, 151050D, 27900D, 4185D, 1395D, 22320D}, _
+                         {sell("約定金額"), sell("金額"), sell("取得単価"), sell("取得価額"), sell("譲渡損益"), sell("所得税"), sell("住民税"), sell("実損益")})
             Assert.Equal(CSng(22320 / 151050), sell("回収率"))
-            Assert.Equal("トヨタ自動車", Ui.Rows("SELECT 銘柄名 FROM 売買銘柄情報 WHERE 銘柄コード = '7203'")(0)(0))
+            Assert.Equal("トヨタ自動車", Ui.Table("売買銘柄情報").Select("銘柄コード = '7203'")(0)("銘柄名"))
+
+            f = ui.Open(Of frmInputBai)()
+            Assert.Equal(#6/3/2024#, f.dbgKai(0, 0))
+            Assert.Equal(151050D, f.dbgKai(0, 6))
+            Assert.Equal(22320D, f.dbgUri(0, 13))
+            Assert.Empty(ui.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnknownCodeIsReported()
+        Using ui As New Ui
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            Ui.SetCell(f.dbgKai, 0, 0, #6/3/2024#)
+            Ui.SetCell(f.dbgKai, 0, 1, "0001")
+            Ui.MoveTo(f.dbgKai, 0, 3)
+            Assert.Contains(ui.Messages, Function(m) m.Contains("該当する銘柄コードはありません。"))
+        End Using
+    End Sub
+
+    ''' <summary>Deleting the second buy of a code recomputes its sell from the first alone.</summary>
+    <Fact>
+    Public Sub DeletedBuyIsRemovedAndTheSellRecomputed()
+        Using ui As New Ui
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            EnterBuy(f, 0, #6/3/2024#, "7203", 100, 1500D, 1050D)
+            EnterBuy(f, 1, #6/4/2024#, "7203", 100, 1600D, 1050D)
+            EnterSell(f, 0, #7/1/2024#, "7203", 100, 1800D, 1050D)
+            Assert.Equal(156100D, f.dbgUri(0, 9))
+            f.Close()
+
+            f = ui.Open(Of frmInputBai)()
+            f.dbgKai.Focus()
+            f.dbgKai.CurrentCell = New DataGridCell(1, 0)
+            f.dbgKai.Select(1)
+            Ui.PressKey(f, Keys.Delete)
+            Assert.Contains(ui.Messages, Function(m) m.Contains("選択されている買いデータを削除してもよろしいいですか？"))
+            f.Close()
+
+            Dim rows As DataRowCollection = Ui.Table("売買データ").Rows
+            Assert.Equal(2, rows.Count)
+            Assert.Equal(#6/3/2024#, rows(0)("約定日"))
+            Assert.Equal({151050D, 27900D, 22320D}, {rows(1)("取得価額"), rows(1)("譲渡損益"), rows(1)("実損益")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CodeListFiltersBothGridsAndRightClickRemovesACode()
+        Using ui As New Ui
+            EnterTrades(ui)
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            f.lstMei.SelectedIndex = f.lstMei.FindString("7203")
+            Ui.Click(f.lstMei)
+            Assert.Equal(1, f.BindingContext(f.dbgKai.DataSource).Count)
+            Assert.Equal("7203", f.dbgKai(0, 1))
+            Assert.Equal(1, f.BindingContext(f.dbgUri.DataSource).Count)
+            f.lstMei.SelectedIndex = f.lstMei.FindString("6758")
+            Ui.Click(f.lstMei)
+            Assert.Equal(0, f.BindingContext(f.dbgUri.DataSource).Count)
+            f.lstMei.SelectedIndex = 0
+            Ui.Click(f.lstMei)
+            Assert.Equal(2, f.BindingContext(f.dbgKai.DataSource).Count)
+
+            f.lstMei.SelectedIndex = f.lstMei.FindString("6758")
+            Ui.Click(f.lstMei, MouseButtons.Right)
+            Assert.Equal(-1, f.lstMei.FindString("6758"))
+            Assert.Empty(Ui.Table("売買銘柄情報").Select("銘柄コード = '6758'"))
+            Assert.Single(Ui.Table("売買データ").Select("銘柄コード = '6758'"))
+        End Using
+    End Sub
+
+    ''' <summary>The button shows every trade; the menu item those of the selected code.</summary>
+    <Fact>
+    Public Sub TradeHistoryShowsTheSavedTrades()
+        Using ui As New Ui
+            EnterTrades(ui)
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            EnterBuy(f, 2, #8/1/2024#, "7974", 10, 9000D, 500D)
+            f.btnToriHistory.PerformClick()
+            Ui.Pump()
+            Dim history As frmToriHistory = Application.OpenForms.OfType(Of frmToriHistory).Last()
+            Assert.Equal(4, history.BindingContext(history.dbgToriHistory.DataSource, "売買データ").Count)
+            Assert.Equal(4, Ui.Table("売買データ").Rows.Count)
+
+            f.lstMei.SelectedIndex = f.lstMei.FindString("7203")
+            Ui.Click(f.lstMei)
+            f.mnuMenuTriHistory.PerformClick()
+            Ui.Pump()
+            history = Application.OpenForms.OfType(Of frmToriHistory).Last()
+            Assert.Equal(2, history.BindingContext(history.dbgToriHistory.DataSource, "売買データ").Count)
+            Assert.Equal({"買い", "売り"}, {history.dbgToriHistory(0, 1), history.dbgToriHistory(1, 1)})
+            Assert.Equal(-151050D, CDec(history.dbgToriHistory(0, 6)))
+            Assert.Equal(178950D, CDec(history.dbgToriHistory(1, 6)))
+            Assert.True(IsDBNull(history.dbgToriHistory(0, 7)))
+            Assert.Equal(22320D, CDec(history.dbgToriHistory(1, 7)))
+        End Using
+    End Sub
+
+    ''' <summary>In the trial state more than 10 trades (here 12) lock both grids.</summary>
+    <Fact>
+    Public Sub TrialLimitLocksTheGrids()
+        Using ui As New Ui
+            EnterTrades(ui)
+            For i As Integer = 1 To 2
+                executeBySQL("INSERT INTO 売買データ (区分, 約定日, 銘柄コード, 株数) SELECT 区分, 約定日, 銘柄コード, 株数 FROM 売買データ")
+            Next
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            Assert.Contains(ui.Messages, Function(m) m.Contains("試用回数が切れました。"))
+            Assert.True(f.dbgKai.ReadOnly)
+            Assert.True(f.dbgUri.ReadOnly)
         End Using
     End Sub
 

@@ -62,6 +62,22 @@ Public Class Ui
         Pump()
     End Sub
 
+    ''' <summary>A key pressed on the form, through its ProcessCmdKey as WinForms calls it.</summary>
+    Public Shared Sub PressKey(ByVal f As Form, ByVal key As Keys)
+        f.GetType().GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {New Message(), key})
+        Pump()
+    End Sub
+
+    ''' <summary>A click, or with a button a mouse press, on the control, as the control raises it.</summary>
+    Public Shared Sub Click(ByVal c As Control, Optional ByVal button As MouseButtons = MouseButtons.None)
+        If button = MouseButtons.None Then
+            GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {EventArgs.Empty})
+        Else
+            GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {New MouseEventArgs(button, 1, 1, 1, 0)})
+        End If
+        Pump()
+    End Sub
+
     Public Shared Sub Pump()
         For i As Integer = 1 To 5
             Application.DoEvents()
@@ -69,9 +85,11 @@ Public Class Ui
         Next
     End Sub
 
-    ''' <summary>Rows of a query on the data file, through the program's own data access.</summary>
-    Public Shared Function Rows(ByVal sql As String) As DataRowCollection
-        Return selectBySQL(sql, "t").Tables("t").Rows
+    ''' <summary>The rows of a table of the data file in key order, read through the program's own data access.</summary>
+    Public Shared Function Table(ByVal name As String) As DataTable
+        Dim dt As DataTable = selectBySQL("SELECT * FROM " & name, name).Tables(name)
+        dt.DefaultView.Sort = dt.Columns(0).ColumnName
+        Return dt.DefaultView.ToTable()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
