@@ -824,10 +824,10 @@ Public Class frmInputHai
 
             Select Case colNo
 
-                ' Entering either tax cell fills empty amounts with 0 and sets 実益 = 配当金 − (所得税 +
-                ' 住民税). For example, 10,000 − (1,500 + 500) = 8,000. The total below is then
-                ' refreshed.
-                Case 4, 5
+                ' Entering either tax cell or 実益 fills empty amounts with 0 and sets 実益 = 配当金 −
+                ' (所得税 + 住民税), so a 住民税 just typed counts too. For example, 10,000 − (1,500 + 500) =
+                ' 8,000. The total below is then refreshed.
+                Case 4, 5, 6
                     If IsDBNull(dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3)) Then
                         dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) = 0
                     End If
@@ -842,11 +842,6 @@ Public Class frmInputHai
 
                     '損益計の再計算
                     SumComp()
-
-                Case 6
-                    If IsDBNull(dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 6)) Then
-                        dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 6) = 0
-                    End If
             End Select
 
         Catch ex As Exception
@@ -1202,6 +1197,15 @@ Public Class frmInputHai
 
         End Try
 
+    End Function
+
+    ''' <summary>
+    ''' Closing validates only the cell being left, as on Windows. Mono validates every cell of the
+    ''' grid, and the dividend cell's Validated would recompute the current row's taxes over the
+    ''' ones typed by hand.
+    ''' </summary>
+    Public Overrides Function ValidateChildren() As Boolean
+        Return Validate()
     End Function
 
     Private Sub mnuMenuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMenuExit.Click

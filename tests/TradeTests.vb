@@ -85,7 +85,7 @@ Public Class TradeTests
             f.dbgKai.Focus()
             f.dbgKai.CurrentCell = New DataGridCell(1, 0)
             f.dbgKai.Select(1)
-            Ui.PressKey(f, Keys.Delete)
+            Ui.PressKey(f.dbgKai, Keys.Delete)
             Assert.Contains(ui.Messages, Function(m) m.Contains("選択されている買いデータを削除してもよろしいいですか？"))
             f.Close()
 

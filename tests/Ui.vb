@@ -62,9 +62,12 @@ Public Class Ui
         Pump()
     End Sub
 
-    ''' <summary>A key pressed on the form, through its ProcessCmdKey as WinForms calls it.</summary>
-    Public Shared Sub PressKey(ByVal f As Form, ByVal key As Keys)
-        f.GetType().GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {New Message(), key})
+    ''' <summary>A key pressed on the control, passed on as the message loop does.</summary>
+    Public Shared Sub PressKey(ByVal c As Control, ByVal key As Keys)
+        Dim msg As Message = Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)
+        If Not c.PreProcessMessage(msg) Then
+            GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {msg})
+        End If
         Pump()
     End Sub
 
