@@ -414,7 +414,7 @@ Public Class frmYearComp
             ' Blank text is accepted here; btn集計_Click decides what a blank end means.
             If .Text <> "" Then
                 If IsDate(.Text) = False Then
-                    MessageBox.Show("正しい日付を入力してください。", "月別損益集計")
+                    MessageBox.Show("正しい日付を入力してください。", "年別損益集計")
                     e.Cancel = True
                     Exit Sub
                 End If
@@ -426,7 +426,7 @@ Public Class frmYearComp
         With txt期間至
             If .Text <> "" Then
                 If IsDate(.Text) = False Then
-                    MessageBox.Show("正しい日付を入力してください。", "月別損益集計")
+                    MessageBox.Show("正しい日付を入力してください。", "年別損益集計")
                     e.Cancel = True
                     Exit Sub
                 End If
@@ -440,14 +440,14 @@ Public Class frmYearComp
         ' A String compared with Nothing by = is treated as "", so these checks test for blank
         ' text.
         If txt期間自.Text <> Nothing And txt期間至.Text = Nothing Then
-            MessageBox.Show("至日付を入力してください。", "月別損益集計")
+            MessageBox.Show("至日付を入力してください。", "年別損益集計")
             txt期間至.Focus()
             Exit Sub
         End If
         ' The range is refused when 期間自 is later than 期間至.
         If txt期間自.Text <> Nothing And txt期間至.Text <> Nothing Then
             If CDate(txt期間自.Text) > CDate(txt期間至.Text) Then
-                MessageBox.Show("期間自より大きい日付を入力してください。", "月別損益集計")
+                MessageBox.Show("期間自より大きい日付を入力してください。", "年別損益集計")
                 txt期間至.Focus()
                 Exit Sub
             End If

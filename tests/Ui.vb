@@ -22,7 +22,7 @@ Public Class Ui
     Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
         For Each f As Form In New ArrayList(Application.OpenForms)
             If f.GetType().Name = "MessageBoxForm" Then
-                Dim text As String = ""
+                Dim text As String = f.Text & vbLf
                 For Each field As FieldInfo In f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
                     If field.FieldType Is GetType(String) Then text &= CStr(field.GetValue(f)) & vbLf
                 Next
@@ -68,6 +68,14 @@ Public Class Ui
         If Not c.PreProcessMessage(msg) Then
             GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {msg})
         End If
+        Pump()
+    End Sub
+
+    ''' <summary>Types the text into the box and leaves it, so that it is validated.</summary>
+    Public Shared Sub TypeText(ByVal box As TextBox, ByVal text As String)
+        box.Focus()
+        box.Text = text
+        box.FindForm().SelectNextControl(box, True, True, True, True)
         Pump()
     End Sub
 
