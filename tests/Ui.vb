@@ -4,19 +4,27 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Drives the program's forms as a user does, on a fresh data file: answers every message box
-''' (Yes, or the answer set) and keeps its text, and hands every other open form to OnForm.
+''' (Yes, or the answer set) and keeps its text, keeps the exceptions raised in the message loop,
+''' and hands every other open form to OnForm.
 ''' </summary>
 Public Class Ui
     Implements IDisposable
 
     Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Errors As New List(Of Exception)
     Public Answer As DialogResult = DialogResult.Yes
     Public OnForm As Action(Of Form)
     Private WithEvents Ticker As New Timer With {.Interval = 20}
 
     Public Sub New()
         IO.File.Delete(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "kabu.mdb"))
+        AddHandler Application.ThreadException, AddressOf OnThreadException
         Ticker.Start()
+    End Sub
+
+    ''' <summary>An exception that an event handler raised inside the message loop.</summary>
+    Private Sub OnThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        Errors.Add(e.Exception)
     End Sub
 
     Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
@@ -108,6 +116,7 @@ Public Class Ui
             f.Dispose()
         Next
         Ticker.Dispose()
+        RemoveHandler Application.ThreadException, AddressOf OnThreadException
     End Sub
 
 End Class
