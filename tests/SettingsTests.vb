@@ -89,10 +89,7 @@ Public Class SettingsTests
             Assert.False(Ui.Table("銘柄マスタ").Columns.Contains("銘柄名カナ"))
             info.Close()
 
-            TradeTests.EnterTrades(ui)
-            For i As Integer = 1 To 2
-                executeBySQL("INSERT INTO 売買データ (区分, 約定日, 銘柄コード, 株数) SELECT 区分, 約定日, 銘柄コード, 株数 FROM 売買データ")
-            Next
+            TradeTests.EnterTwelveTrades(ui)
             Password_Chk = 0
             ui.OnForm = Sub(f)
                             If TypeOf f Is frmCodeChk Then CType(f, frmCodeChk).btnCancel.PerformClick()

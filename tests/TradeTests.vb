@@ -28,6 +28,14 @@ Public Class TradeTests
         f.Close()
     End Sub
 
+    ''' <summary>The trades of EnterTrades, doubled twice by the program's own SQL: past the trial limit.</summary>
+    Friend Shared Sub EnterTwelveTrades(ByVal ui As Ui)
+        EnterTrades(ui)
+        For i As Integer = 1 To 2
+            executeBySQL("INSERT INTO 売買データ (区分, 約定日, 銘柄コード, 株数) SELECT 区分, 約定日, 銘柄コード, 株数 FROM 売買データ")
+        Next
+    End Sub
+
     <Fact>
     Public Sub BuyAndSellAreComputedSavedAndShownAgain()
         Using ui As New Ui
@@ -148,14 +156,11 @@ Public Class TradeTests
         End Using
     End Sub
 
-    ''' <summary>In the trial state more than 10 trades (here 12) lock both grids.</summary>
+    ''' <summary>In the trial state more than 10 trades lock both grids.</summary>
     <Fact>
     Public Sub TrialLimitLocksTheGrids()
         Using ui As New Ui
-            EnterTrades(ui)
-            For i As Integer = 1 To 2
-                executeBySQL("INSERT INTO 売買データ (区分, 約定日, 銘柄コード, 株数) SELECT 区分, 約定日, 銘柄コード, 株数 FROM 売買データ")
-            Next
+            EnterTwelveTrades(ui)
             Dim f As frmInputBai = ui.Open(Of frmInputBai)()
             Assert.Contains(ui.Messages, Function(m) m.Contains("試用回数が切れました。"))
             Assert.True(f.dbgKai.ReadOnly)
