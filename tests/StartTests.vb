@@ -23,6 +23,7 @@ Public Class StartTests
                 Assert.True(opened.ContainsKey(caption), caption)
             Next
             Assert.Empty(ui.Messages)
+            Assert.Empty(ui.Errors)
             Assert.Equal(5, CType(opened("銘柄マスタ"), frmMeigaraSet).BindingContext(CType(opened("銘柄マスタ"), frmMeigaraSet).dbgJouZei.DataSource, "銘柄マスタ").Count)
             Assert.Equal("所得税", CType(opened("譲渡税率設定"), frmJouZeiSet).dbgJouZei(0, 1))
             Assert.Equal(5.0F, CType(opened("配当金税率設定"), frmHaiZeiSet).dbgJouZei(1, 3))
