@@ -11,13 +11,10 @@ Module clsAccessData
 
     Public Function selectBySQL(ByVal sql As String, ByVal tableName As String) As DataSet
         Dim ds As New DataSet
-        Dim da As New OleDb.OleDbDataAdapter(sql, getSqlConn())
-        Try
+        ' Fill opens the closed connection itself and closes it again
+        Using da As New OleDb.OleDbDataAdapter(sql, getSqlConn())
             da.Fill(ds, tableName)
-        Finally
-            da.SelectCommand.Connection.Close()
-            da.Dispose()
-        End Try
+        End Using
         Return ds
     End Function
 

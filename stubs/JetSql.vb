@@ -128,9 +128,6 @@ Namespace Global.System.Data.OleDb
                 Case OleDbType.VarChar, OleDbType.VarWChar, OleDbType.Char, OleDbType.WChar
                     Return CStr(value)
             End Select
-            If TypeOf value Is Decimal Then Return CDbl(value)
-            If TypeOf value Is Single Then Return CDbl(CSng(value))
-            If TypeOf value Is Boolean Then Return If(CBool(value), 1, 0)
             Return value
         End Function
 

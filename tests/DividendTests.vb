@@ -72,10 +72,7 @@ Public Class DividendTests
             Ui.Pump()
             Assert.Equal(2, f.BindingContext(f.dbgJouZei.DataSource).Count)
 
-            f.dbgJouZei.Focus()
-            f.dbgJouZei.CurrentCell = New DataGridCell(0, 0)
-            f.dbgJouZei.Select(0)
-            Ui.PressKey(f.dbgJouZei, Keys.Delete)
+            Ui.DeleteRow(f.dbgJouZei, 0)
             Assert.Contains(ui.Messages, Function(m) m.Contains("削除してもよろしいいですか？"))
             f.Close()
             Assert.Equal("6758", Ui.Table("配当金データ").Rows.Cast(Of DataRow).Single()("銘柄コード"))

@@ -90,10 +90,7 @@ Public Class TradeTests
             f.Close()
 
             f = ui.Open(Of frmInputBai)()
-            f.dbgKai.Focus()
-            f.dbgKai.CurrentCell = New DataGridCell(1, 0)
-            f.dbgKai.Select(1)
-            Ui.PressKey(f.dbgKai, Keys.Delete)
+            Ui.DeleteRow(f.dbgKai, 1)
             Assert.Contains(ui.Messages, Function(m) m.Contains("選択されている買いデータを削除してもよろしいいですか？"))
             f.Close()
 

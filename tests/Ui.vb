@@ -87,6 +87,14 @@ Public Class Ui
         Pump()
     End Sub
 
+    ''' <summary>Selects the grid's row, as a click on its row header does, and presses Delete.</summary>
+    Public Shared Sub DeleteRow(ByVal grid As DataGrid, ByVal row As Integer)
+        grid.Focus()
+        grid.CurrentCell = New DataGridCell(row, 0)
+        grid.Select(row)
+        PressKey(grid, Keys.Delete)
+    End Sub
+
     ''' <summary>A click, or with a button a mouse press, on the control, as the control raises it.</summary>
     Public Shared Sub Click(ByVal c As Control, Optional ByVal button As MouseButtons = MouseButtons.None)
         If button = MouseButtons.None Then
