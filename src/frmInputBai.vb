@@ -80,6 +80,11 @@ Public Class frmInputBai
     ''' </summary>
     Private bZeiComp As Boolean     ' 税計算フラグ
     Private bEdit As Boolean        ' 訂正可能モードフラグ(TRUEは可能）
+    ''' <summary>
+    ''' True from a row's move in its view until the grid is moved to it (行確定). The grid's move then
+    ''' prepares the cell entered.
+    ''' </summary>
+    Private bRowMoving As Boolean
 
     Private Sub frmInputBai_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -97,6 +102,10 @@ Public Class frmInputBai
                 dbgUri.ReadOnly = True
                 MessageBox.Show("試用回数が切れました。" & vbCrLf & "継続して使用される場合は、おそれいりますが解除キーを取得してください。", "株売買損益管理")
             End If
+
+            ' The styles are found through their MappingName, the table name 売買データ. Set before the
+            ' views are bound, the grids make their edit boxes with these columns.
+            Call Set_DataGridTableStyle()
 
             'データセットの準備
             BaiSet = New DataSet
@@ -141,9 +150,6 @@ Public Class frmInputBai
             ' Now is read once here. Every row added while the form stays open gets the time the
             ' form was loaded.
             BaiSet.Tables("売買データ").Columns("登録日時").DefaultValue = Now
-            ' The styles are found through their MappingName, the table name 売買データ, so they apply
-            ' to the views already bound.
-            Call Set_DataGridTableStyle()
 
             'システムテーブルから各種情報を取得
             strSQL = "SELECT システム.* "
@@ -279,6 +285,7 @@ Public Class frmInputBai
 
                 End Select
             End If
+            If bRowMoving Then Exit Sub
 
             '空のカラムグリッドに遷移時に初期処理
             Select Case CurCol
@@ -398,6 +405,7 @@ Public Class frmInputBai
 
                 End Select
             End If
+            If bRowMoving Then Exit Sub
 
             '空のカラムグリッドに遷移時に初期処理
             Select Case CurCol
@@ -1295,7 +1303,7 @@ Public Class frmInputBai
     ''' Derives the sell amounts from the row at iRow. For example, with 株数 100, 単価 1,800 and 手数料
     ''' 1,050, 約定金額 is 180,000 and 受渡金額 is 180,000 − 1,050 = 178,950.
     ''' </summary>
-    Private Function 約定受渡金額算出(ByVal iRow As Long)
+    Private Function 約定受渡金額算出(ByRef iRow As Long)
 
         Dim decDaika As Decimal
         Dim decRieki As Decimal
@@ -1340,7 +1348,7 @@ Public Class frmInputBai
     ''' Fills 取得単価 (column 8) and 取得価額 (column 9) from GetPriceComp's fifth and sixth arguments,
     ''' then sets 譲渡損益 = 受渡金額 − 取得価額. For example, 178,950 − 151,050 = 27,900.
     ''' </summary>
-    Private Function 取得単価価額算出(ByVal iRow As Long)
+    Private Function 取得単価価額算出(ByRef iRow As Long)
 
         Dim decRieki As Decimal
         Dim decDaika As Decimal
@@ -1353,7 +1361,7 @@ Public Class frmInputBai
                     ' Commits the pending edit of the grid's current row to BaiSet before BaiSet
                     ' is passed to GetPriceComp. Values typed in the grid are not in the DataTable
                     ' until EndEdit.
-                    dvUri(dbgUri.CurrentCell.RowNumber).EndEdit()
+                    iRow = 行確定(dbgUri, dvUri, iRow)
                 End If
 
                 '値幅、損益計算
@@ -2925,7 +2933,7 @@ Public Class frmInputBai
     ''' Derives the buy amounts for the row at iRow. For example, with 株数 100, 単価 1,500 and 手数料
     ''' 1,050, 約定金額 (column 9) is 150,000 and 金額 (column 6) is 150,000 + 1,050 = 151,050.
     ''' </summary>
-    Private Function 購入価額算出(ByVal iRow As Long)
+    Private Function 購入価額算出(ByRef iRow As Long)
 
         Dim decRieki As Decimal
         Dim decDaika As Decimal
@@ -2944,7 +2952,7 @@ Public Class frmInputBai
                 ' The edit is committed to BaiSet before GetPriceComp and SonReComp are given it.
                 ' A value still in edit would otherwise be left out of the table.
                 If dvKai.Count <> 0 Then
-                    dvKai(dbgKai.CurrentCell.RowNumber).EndEdit()
+                    iRow = 行確定(dbgKai, dvKai, iRow)
                 End If
 
                 '値幅、損益計算
@@ -2968,6 +2976,31 @@ Public Class frmInputBai
         Finally
 
         End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Commits the grid's current row and returns the place that the sorted view gives the row at iRow,
+    ''' which moves when its 約定日 sorts before other rows.
+    ''' </summary>
+    Private Function 行確定(ByVal dbg As DataGrid, ByVal dv As DataView, ByVal iRow As Long) As Long
+
+        Dim drv As DataRowView = dv(CInt(iRow))
+        Dim iNew As Integer
+
+        dv(dbg.CurrentCell.RowNumber).EndEdit()
+        iNew = dv.Find(New Object() {drv("約定日"), drv("ID")})
+
+        ' Mono's grid keeps its row number when the view moves the row and takes no new cell inside CurrentCellChanged, so it follows afterwards.
+        If iRow = dbg.CurrentCell.RowNumber And iNew <> iRow Then
+            bRowMoving = True
+            dbg.BeginInvoke(New MethodInvoker(Sub()
+                                                  bRowMoving = False
+                                                  dbg.CurrentCell = New DataGridCell(iNew, dbg.CurrentCell.ColumnNumber)
+                                              End Sub))
+        End If
+
+        Return iNew
 
     End Function
 

@@ -499,6 +499,9 @@ Public Class frmInputHai
             ' entered.
             JyoDv = New DataView(JyoSet.Tables("配当金データ"), "配当ID IS NOT NULL", "配当日,配当ID", DataViewRowState.CurrentRows Or DataViewRowState.ModifiedCurrent)
 
+            'データグリッドのテーブルスタイルセット
+            Set_DataGridTableStyle()
+
             dbgJouZei.DataSource = JyoDv
             If JyoDv.Count <> 0 Then
                 ' Puts the cursor on the last row, which is the latest date under this sort.
@@ -511,9 +514,6 @@ Public Class frmInputHai
             JyoSet.Tables("配当金データ").Columns("所得税").DefaultValue = 0
             JyoSet.Tables("配当金データ").Columns("住民税").DefaultValue = 0
             JyoSet.Tables("配当金データ").Columns("実益").DefaultValue = 0
-
-            'データグリッドのテーブルスタイルセット
-            Set_DataGridTableStyle()
 
             '銘柄コードセレクトボックスのアイテムのセット
             strSQL = "SELECT 売買銘柄情報.* " & _

@@ -67,6 +67,44 @@ Public Class TradeTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A buy and a sell typed on the new-row lines with dates before the trades in their grids: the
+    ''' view moves each row to its date on its first commit, and the values typed next stay in it.
+    ''' </summary>
+    <Fact>
+    Public Sub BackDatedTradesKeepTheValuesTypedInTheirRows()
+        Using ui As New Ui
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            EnterBuy(f, 0, #6/1/2024#, "7203", 100, 1000D, 0D)
+            EnterSell(f, 0, #8/1/2024#, "7203", 50, 1200D, 0D)
+            f.Close()
+
+            f = ui.Open(Of frmInputBai)()
+            f.dbgKai.Focus()
+            Ui.MoveTo(f.dbgKai, 1, 0)
+            For Each text As String In New String() {"2024/05/01", "6758", Nothing, "100", "2000", "300"}
+                Ui.TypeInCell(f.dbgKai, text)
+            Next
+            f.dbgUri.Focus()
+            Ui.MoveTo(f.dbgUri, 1, 0)
+            For Each text As String In New String() {"2024/07/01", "7203", Nothing, "50", "1100", "200"}
+                Ui.TypeInCell(f.dbgUri, text)
+            Next
+            f.Close()
+
+            Dim buys As DataRow() = Ui.Table("売買データ").Select("区分 = 0", "約定日")
+            Assert.Equal({"6758", "7203"}, {buys(0)("銘柄コード"), buys(1)("銘柄コード")})
+            Assert.Equal({300D, 200300D, 0D, 100000D}, {buys(0)("手数料"), buys(0)("金額"), buys(1)("手数料"), buys(1)("金額")})
+            Assert.Single(Ui.Table("売買銘柄情報").Select("銘柄コード = '6758'"))
+            Dim sells As DataRow() = Ui.Table("売買データ").Select("区分 = 1", "約定日")
+            Assert.Equal({200D, 54800D, 1000D, 50000D, 4800D, 720D, 240D, 3840D}, _
+                         {sells(0)("手数料"), sells(0)("金額"), sells(0)("取得単価"), sells(0)("取得価額"), sells(0)("譲渡損益"), sells(0)("所得税"), sells(0)("住民税"), sells(0)("実損益")})
+            Assert.Equal({0D, 60000D, 10000D, 1500D, 500D, 8000D}, _
+                         {sells(1)("手数料"), sells(1)("金額"), sells(1)("譲渡損益"), sells(1)("所得税"), sells(1)("住民税"), sells(1)("実損益")})
+            Assert.Empty(ui.Messages)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UnknownCodeIsReported()
         Using ui As New Ui

@@ -70,6 +70,16 @@ Public Class Ui
         Pump()
     End Sub
 
+    ''' <summary>
+    ''' Types the text (Nothing: none) into the grid's current cell, as its edit box takes it, and
+    ''' presses Tab there, so that the grid moves as it does for a user.
+    ''' </summary>
+    Public Shared Sub TypeInCell(ByVal grid As DataGrid, ByVal text As String)
+        Dim box As TextBox = CType(grid.TableStyles(0).GridColumnStyles(grid.CurrentCell.ColumnNumber), DataGridTextBoxColumn).TextBox
+        If text IsNot Nothing Then box.Text = text
+        PressKey(box, Keys.Tab)
+    End Sub
+
     ''' <summary>A key pressed on the control, passed on as the message loop does.</summary>
     Public Shared Sub PressKey(ByVal c As Control, ByVal key As Keys)
         Dim msg As Message = Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)
