@@ -82,12 +82,12 @@ Public Class TradeTests
             f = ui.Open(Of frmInputBai)()
             f.dbgKai.Focus()
             Ui.MoveTo(f.dbgKai, 1, 0)
-            For Each text As String In New String() {"2024/05/01", "6758", Nothing, "100", "2000", "300"}
+            For Each text As String In New String() {"2024/05/01", "6758", "", "100", "2000", "300"}
                 Ui.TypeInCell(f.dbgKai, text)
             Next
             f.dbgUri.Focus()
             Ui.MoveTo(f.dbgUri, 1, 0)
-            For Each text As String In New String() {"2024/07/01", "7203", Nothing, "50", "1100", "200"}
+            For Each text As String In New String() {"2024/07/01", "7203", "", "50", "1100", "200"}
                 Ui.TypeInCell(f.dbgUri, text)
             Next
             f.Close()

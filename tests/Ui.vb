@@ -71,13 +71,16 @@ Public Class Ui
     End Sub
 
     ''' <summary>
-    ''' Types the text (Nothing: none) into the grid's current cell, as its edit box takes it, and
-    ''' presses Tab there, so that the grid moves as it does for a user.
+    ''' Types the text (or none) into the grid's current cell and presses Tab, as keys sent to the
+    ''' cell's edit box, so that the grid takes them and moves as it does for a user.
     ''' </summary>
     Public Shared Sub TypeInCell(ByVal grid As DataGrid, ByVal text As String)
-        Dim box As TextBox = CType(grid.TableStyles(0).GridColumnStyles(grid.CurrentCell.ColumnNumber), DataGridTextBoxColumn).TextBox
-        If text IsNot Nothing Then box.Text = text
-        PressKey(box, Keys.Tab)
+        CType(grid.TableStyles(0).GridColumnStyles(grid.CurrentCell.ColumnNumber), DataGridTextBoxColumn).TextBox.Focus()
+        Pump()
+        SendKeys.SendWait(text)
+        Pump()
+        SendKeys.SendWait("{TAB}")
+        Pump()
     End Sub
 
     ''' <summary>A key pressed on the control, passed on as the message loop does.</summary>
