@@ -461,6 +461,16 @@ Public Class frmInputBai
     End Sub
 
     ''' <summary>
+    ''' Entering an empty grid sets its current cell on the new-row line, so that the grid starts the row.
+    ''' </summary>
+    Private Sub dbg_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles dbgKai.Enter, dbgUri.Enter
+
+        ' Mono's grid starts a row when such a cell is set, not when typing begins: the first value typed on an empty grid was lost.
+        If CType(CType(sender, DataGrid).DataSource, DataView).Count = 0 Then CType(sender, DataGrid).CurrentCell = New DataGridCell(0, 0)
+
+    End Sub
+
+    ''' <summary>
     ''' Saves on close. A row left in edit is committed first, then both tables are written back.
     ''' </summary>
     Private Sub frmInputBai_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Closed

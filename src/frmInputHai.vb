@@ -857,6 +857,16 @@ Public Class frmInputHai
 
     End Sub
 
+    ''' <summary>
+    ''' Entering an empty grid sets its current cell on the new-row line, so that the grid starts the row.
+    ''' </summary>
+    Private Sub dbgJouZei_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles dbgJouZei.Enter
+
+        ' Mono's grid starts a row when such a cell is set, not when typing begins: the first value typed on an empty grid was lost.
+        If JyoDv.Count = 0 Then dbgJouZei.CurrentCell = New DataGridCell(0, 0)
+
+    End Sub
+
     Private Sub cboMeiSel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboMeiSel.SelectedIndexChanged
 
         Try

@@ -105,6 +105,36 @@ Public Class TradeTests
         End Using
     End Sub
 
+    ''' <summary>On a fresh data file each empty entry grid keeps the first value typed into it.</summary>
+    <Fact>
+    Public Sub FirstValuesTypedOnEmptyGridsAreKept()
+        Using ui As New Ui
+            Dim f As frmInputBai = ui.Open(Of frmInputBai)()
+            f.dbgKai.Focus()
+            For Each text As String In New String() {"2024/06/03", "7203", "", "100", "1000", "500"}
+                Ui.TypeInCell(f.dbgKai, text)
+            Next
+            f.dbgUri.Focus()
+            For Each text As String In New String() {"2024/08/01", "7203", "", "50", "1500"}
+                Ui.TypeInCell(f.dbgUri, text)
+            Next
+            f.Close()
+            Dim h As frmInputHai = ui.Open(Of frmInputHai)()
+            h.dbgJouZei.Focus()
+            For Each text As String In New String() {"2024/09/30", "7203", "", "10000", "", ""}
+                Ui.TypeInCell(h.dbgJouZei, text)
+            Next
+            h.Close()
+
+            Dim rows As DataRowCollection = Ui.Table("売買データ").Rows
+            Assert.Equal({#6/3/2024#, #8/1/2024#}, {rows(0)("約定日"), rows(1)("約定日")})
+            Assert.Equal({100500D, 75000D}, {rows(0)("金額"), rows(1)("金額")})
+            Dim dividend As DataRow = Ui.Table("配当金データ").Rows(0)
+            Assert.Equal({#9/30/2024#, 8000D}, {dividend("配当日"), dividend("実益")})
+            Assert.Empty(ui.Messages)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UnknownCodeIsReported()
         Using ui As New Ui

@@ -51,15 +51,12 @@ Public Class Ui
     End Function
 
     ''' <summary>
-    ''' Moves to the cell (CurrentCellChanged runs) and sets its value, as a user types it. On the
-    ''' grid's new-row line the row is started first, as the grid does when typing begins there.
+    ''' Moves to the cell (CurrentCellChanged runs) and sets its value, as a user types it.
     ''' </summary>
     Public Shared Sub SetCell(ByVal grid As DataGrid, ByVal row As Integer, ByVal col As Integer, ByVal value As Object)
         grid.Focus()
         grid.CurrentCell = New DataGridCell(row, col)
         Pump()
-        Dim cm As CurrencyManager = CType(grid.BindingContext(grid.DataSource, grid.DataMember), CurrencyManager)
-        If row >= cm.Count Then cm.AddNew()
         grid(row, col) = value
         Pump()
     End Sub
