@@ -33,6 +33,7 @@ Public Class frmCodeChk
         Me.Controls.AddRange(New System.Windows.Forms.Control() {lbl, Me.txtCode, Me.btnOK, Me.btnCancel})
         Me.AcceptButton = Me.btnOK
         Me.CancelButton = Me.btnCancel
+        Me.KeyPreview = True
         Me.ClientSize = New System.Drawing.Size(272, 96)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -48,6 +49,14 @@ Public Class frmCodeChk
             Password_Chk = 2
         End If
         Me.Close()
+
+    End Sub
+
+    Private Sub frmCodeChk_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+
+        ' Its callers pump Application.DoEvents, which under Mono passes no key to AcceptButton or CancelButton.
+        If e.KeyCode = Keys.Enter Then btnOK.PerformClick()
+        If e.KeyCode = Keys.Escape Then btnCancel.PerformClick()
 
     End Sub
 

@@ -29,6 +29,19 @@ Public Class frmMain
 
     End Sub
 
+    ''' <summary>
+    ''' The program's start. An exception that a screen raises again after showing its message is shown,
+    ''' and the program goes on.
+    ''' </summary>
+    <STAThread()> _
+    Public Shared Sub Main()
+
+        ' Without a handler Mono ends the program on such an exception, where Windows shows it and goes on.
+        AddHandler Application.ThreadException, Sub(sender, e) MessageBox.Show(e.Exception.Message)
+        Application.Run(New frmMain)
+
+    End Sub
+
     Private Sub AddMenuButton(ByVal caption As String, ByVal screen As Type)
 
         Dim btn As New System.Windows.Forms.Button

@@ -94,7 +94,8 @@ Partial Class frmMonthComp
         Me.Label1.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Label1.Location = New System.Drawing.Point(240, 24)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(16, 16)
+        ' Mono's Label draws no line of text that does not fit its height: 12 pt needs 19 px.
+        Me.Label1.Size = New System.Drawing.Size(16, 19)
         Me.Label1.TabIndex = 3
         Me.Label1.Text = "～"
         '

@@ -66,7 +66,8 @@ Partial Class frmSysInfo
         Me.Label1.Font = New System.Drawing.Font("ＭＳ Ｐゴシック", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Label1.Location = New System.Drawing.Point(32, 24)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(280, 16)
+        ' Mono's Label draws no line of text that does not fit its height: 12 pt needs 19 px (so do Label2 and lbl試用版).
+        Me.Label1.Size = New System.Drawing.Size(280, 19)
         Me.Label1.TabIndex = 0
         Me.Label1.Text = "株売買損益管理 for .NET  "
         '
@@ -75,7 +76,7 @@ Partial Class frmSysInfo
         Me.Label2.Font = New System.Drawing.Font("ＭＳ Ｐゴシック", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Label2.Location = New System.Drawing.Point(32, 48)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(128, 16)
+        Me.Label2.Size = New System.Drawing.Size(128, 19)
         Me.Label2.TabIndex = 1
         Me.Label2.Text = "Version 1.10"
         '
@@ -85,7 +86,7 @@ Partial Class frmSysInfo
         Me.lbl試用版.ForeColor = System.Drawing.Color.Red
         Me.lbl試用版.Location = New System.Drawing.Point(176, 48)
         Me.lbl試用版.Name = "lbl試用版"
-        Me.lbl試用版.Size = New System.Drawing.Size(64, 16)
+        Me.lbl試用版.Size = New System.Drawing.Size(64, 19)
         Me.lbl試用版.TabIndex = 2
         Me.lbl試用版.Text = "試用版"
         '
