@@ -285,6 +285,7 @@ Public Class frmInputBai
 
                 End Select
             End If
+            ' The row left moved in its view: the grid's move to it prepares the cell entered.
             If bRowMoving Then Exit Sub
 
             '空のカラムグリッドに遷移時に初期処理
@@ -405,6 +406,7 @@ Public Class frmInputBai
 
                 End Select
             End If
+            ' The row left moved in its view: the grid's move to it prepares the cell entered.
             If bRowMoving Then Exit Sub
 
             '空のカラムグリッドに遷移時に初期処理

@@ -82,14 +82,10 @@ Public Class TradeTests
             f = ui.Open(Of frmInputBai)()
             f.dbgKai.Focus()
             Ui.MoveTo(f.dbgKai, 1, 0)
-            For Each text As String In New String() {"2024/05/01", "6758", "", "100", "2000", "300"}
-                Ui.TypeInCell(f.dbgKai, text)
-            Next
+            Ui.TypeInCells(f.dbgKai, "2024/05/01", "6758", "", "100", "2000", "300")
             f.dbgUri.Focus()
             Ui.MoveTo(f.dbgUri, 1, 0)
-            For Each text As String In New String() {"2024/07/01", "7203", "", "50", "1100", "200"}
-                Ui.TypeInCell(f.dbgUri, text)
-            Next
+            Ui.TypeInCells(f.dbgUri, "2024/07/01", "7203", "", "50", "1100", "200")
             f.Close()
 
             Dim buys As DataRow() = Ui.Table("売買データ").Select("区分 = 0", "約定日")
@@ -111,19 +107,13 @@ Public Class TradeTests
         Using ui As New Ui
             Dim f As frmInputBai = ui.Open(Of frmInputBai)()
             f.dbgKai.Focus()
-            For Each text As String In New String() {"2024/06/03", "7203", "", "100", "1000", "500"}
-                Ui.TypeInCell(f.dbgKai, text)
-            Next
+            Ui.TypeInCells(f.dbgKai, "2024/06/03", "7203", "", "100", "1000", "500")
             f.dbgUri.Focus()
-            For Each text As String In New String() {"2024/08/01", "7203", "", "50", "1500"}
-                Ui.TypeInCell(f.dbgUri, text)
-            Next
+            Ui.TypeInCells(f.dbgUri, "2024/08/01", "7203", "", "50", "1500")
             f.Close()
             Dim h As frmInputHai = ui.Open(Of frmInputHai)()
             h.dbgJouZei.Focus()
-            For Each text As String In New String() {"2024/09/30", "7203", "", "10000", "", ""}
-                Ui.TypeInCell(h.dbgJouZei, text)
-            Next
+            Ui.TypeInCells(h.dbgJouZei, "2024/09/30", "7203", "", "10000", "", "")
             h.Close()
 
             Dim rows As DataRowCollection = Ui.Table("売買データ").Rows

@@ -68,16 +68,18 @@ Public Class Ui
     End Sub
 
     ''' <summary>
-    ''' Types the text (or none) into the grid's current cell and presses Tab, as keys sent to the
+    ''' Types each text (or none) into the grid's current cell and presses Tab, as keys sent to the
     ''' cell's edit box, so that the grid takes them and moves as it does for a user.
     ''' </summary>
-    Public Shared Sub TypeInCell(ByVal grid As DataGrid, ByVal text As String)
-        CType(grid.TableStyles(0).GridColumnStyles(grid.CurrentCell.ColumnNumber), DataGridTextBoxColumn).TextBox.Focus()
-        Pump()
-        SendKeys.SendWait(text)
-        Pump()
-        SendKeys.SendWait("{TAB}")
-        Pump()
+    Public Shared Sub TypeInCells(ByVal grid As DataGrid, ByVal ParamArray texts As String())
+        For Each text As String In texts
+            CType(grid.TableStyles(0).GridColumnStyles(grid.CurrentCell.ColumnNumber), DataGridTextBoxColumn).TextBox.Focus()
+            Pump()
+            SendKeys.SendWait(text)
+            Pump()
+            SendKeys.SendWait("{TAB}")
+            Pump()
+        Next
     End Sub
 
     ''' <summary>A key pressed on the control, passed on as the message loop does.</summary>
