@@ -27,7 +27,7 @@ Public Class frmInputBai
     Private conn As System.Data.OleDb.OleDbConnection
 
     'テーブルデータアダプタ
-    Private daBaibai As System.Data.OleDb.OleDbDataAdapter
+    Private WithEvents daBaibai As System.Data.OleDb.OleDbDataAdapter
     Private daBaiMei As System.Data.OleDb.OleDbDataAdapter
 
     '（データアダプタの）コマンドオブジェクト
@@ -1294,6 +1294,7 @@ Public Class frmInputBai
             objTextBoxColumn = Nothing
 
             dbgUri.TableStyles.Add(objDataGridTableStyle)
+            objDataGridTableStyle = Nothing
             dbgUri.CaptionBackColor = Color.FromArgb(255, 113, 0)
 
         Catch exc As Exception
@@ -2484,7 +2485,8 @@ Public Class frmInputBai
 
             ' The table and its ID key are created before Fill, and Fill adds the remaining
             ' columns from the SELECT. The primary key lets Fill match rows by ID. AutoIncrement
-            ' gives each new grid row a non-null local ID, and the delete handling and
+            ' gives each new grid row a non-null local ID, above any ID of the data file, until
+            ' daBaibai_RowUpdated puts the data file's own ID in its place. The delete handling and
             ' GetPriceComp read that ID from the hidden grid column.
             dtTable = BaiSet.Tables.Add("売買データ")
 
@@ -2492,6 +2494,7 @@ Public Class frmInputBai
             tblColumnId = dtTable.Columns.Add("ID", System.Type.GetType("System.Int32"))
             dtTable.PrimaryKey = New DataColumn() {tblColumnId}
             tblColumnId.AutoIncrement = True
+            tblColumnId.AutoIncrementSeed = Integer.MaxValue \ 2
 
             'DataSet 内部の DataTable オブジェクト
             daBaibai.Fill(BaiSet, "売買データ")
@@ -2531,6 +2534,16 @@ Public Class frmInputBai
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' A trade just inserted takes the ID that the data file gave it, so that a later UPDATE or
+    ''' DELETE in the same session (after a save through 取引履歴) finds its row.
+    ''' </summary>
+    Private Sub daBaibai_RowUpdated(ByVal sender As Object, ByVal e As System.Data.OleDb.OleDbRowUpdatedEventArgs) Handles daBaibai.RowUpdated
+        If e.Status = UpdateStatus.Continue AndAlso e.StatementType = StatementType.Insert Then
+            e.Row("ID") = New System.Data.OleDb.OleDbCommand("SELECT @@IDENTITY", e.Command.Connection).ExecuteScalar()
+        End If
     End Sub
 
     ''' <summary>

@@ -40,6 +40,8 @@ Namespace Global.System.Data.OleDb
 
         Friend Function Translate(ByVal sql As String) As String
             Dim t As New List(Of String)
+            ' Jet's last AutoNumber given on this connection
+            sql = Regex.Replace(sql, "@@IDENTITY\b", "last_insert_rowid()", RegexOptions.IgnoreCase)
             For Each m As Match In Tokens.Matches(sql)
                 t.Add(m.Value)
             Next

@@ -369,6 +369,34 @@ Namespace Global.System.Data.OleDb
             End Set
         End Property
 
+        ''' <summary>Raised by Update after each row's command has run.</summary>
+        Public Event RowUpdated As OleDbRowUpdatedEventHandler
+
+        Protected Overrides Function CreateRowUpdatedEvent(ByVal dataRow As DataRow, ByVal command As IDbCommand, ByVal statementType As StatementType, ByVal tableMapping As DataTableMapping) As RowUpdatedEventArgs
+            Return New OleDbRowUpdatedEventArgs(dataRow, command, statementType, tableMapping)
+        End Function
+
+        Protected Overrides Sub OnRowUpdated(ByVal value As RowUpdatedEventArgs)
+            RaiseEvent RowUpdated(Me, CType(value, OleDbRowUpdatedEventArgs))
+        End Sub
+
+    End Class
+
+    Public Delegate Sub OleDbRowUpdatedEventHandler(ByVal sender As Object, ByVal e As OleDbRowUpdatedEventArgs)
+
+    Public Class OleDbRowUpdatedEventArgs
+        Inherits RowUpdatedEventArgs
+
+        Public Sub New(ByVal dataRow As DataRow, ByVal command As IDbCommand, ByVal statementType As StatementType, ByVal tableMapping As DataTableMapping)
+            MyBase.New(dataRow, command, statementType, tableMapping)
+        End Sub
+
+        Public Shadows ReadOnly Property Command() As OleDbCommand
+            Get
+                Return CType(MyBase.Command, OleDbCommand)
+            End Get
+        End Property
+
     End Class
 
     ''' <summary>The rows of a query, read at once into a table with Jet's column types.</summary>

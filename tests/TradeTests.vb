@@ -46,11 +46,16 @@ Public Class TradeTests
             Assert.Equal(151050D, f.dbgKai(0, 6))
             Assert.Contains("7203" & vbTab & "トヨタ自動車", f.lstMei.Items.Cast(Of String))
             EnterSell(f, 0, #7/1/2024#, "7203", 100, 1800D, 1050D)
+            f.btnToriHistory.PerformClick()
+            Ui.Pump()
+            Ui.SetCell(f.dbgKai, 0, 7, "NISA")
+            Ui.MoveTo(f.dbgKai, 0, 0)
             f.Close()
 
             Dim rows As DataRowCollection = Ui.Table("売買データ").Rows
             Assert.Equal(2, rows.Count)
             Assert.Equal(0, rows(0)("区分"))
+            Assert.Equal("NISA", rows(0)("メモ欄"))
             Assert.Equal(151050D, rows(0)("金額"))
             Dim sell As DataRow = rows(1)
             Assert.Equal(1, sell("区分"))
