@@ -25,21 +25,25 @@ Public Class MyColorColumn
         foreBrush = New System.Drawing.SolidBrush(_foreColor)
         ' The brushes the grid passes in are always replaced by these colours.
         backBrush = New System.Drawing.SolidBrush(_bkColor)
+        Dim ownBrushes As System.Drawing.Brush() = {foreBrush, backBrush}
         Dim o As Object = Me.GetColumnValueAtRow(source, rowNum)
         If Not o Is Nothing And Not IsDBNull(o) Then
             If CDec(o) = 0 Then
-                foreBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+                foreBrush = System.Drawing.Brushes.Black
             End If
 
             If CDec(o) > 0 Then
-                foreBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
+                foreBrush = System.Drawing.Brushes.Blue
             End If
 
             If CDec(o) < 0 Then
-                foreBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Red)
+                foreBrush = System.Drawing.Brushes.Red
             End If
         End If
         MyBase.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)
+        For Each b As System.Drawing.Brush In ownBrushes
+            b.Dispose()
+        Next
     End Sub
 
     ''' <summary>

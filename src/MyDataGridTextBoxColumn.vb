@@ -25,15 +25,15 @@ Public Class MyDataGridTextBoxColumn
         ' CDec throws on a non-numeric value, so this column must be bound to numbers.
         If Not o Is Nothing And Not IsDBNull(o) Then
             If CDec(o) = 0 Then
-                foreBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+                foreBrush = System.Drawing.Brushes.Black
             End If
 
             If CDec(o) > 0 Then
-                foreBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
+                foreBrush = System.Drawing.Brushes.Blue
             End If
 
             If CDec(o) < 0 Then
-                foreBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Red)
+                foreBrush = System.Drawing.Brushes.Red
             End If
         End If
         MyBase.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)

@@ -20,10 +20,10 @@ Public Class frmDayComp
 
     ''' <summary>
     ''' Set at load to the first day of the earliest trade month and the last day of the latest
-    ''' trade month. The button reuses them when a period bound is left blank. They keep their
-    ''' default value when there are no dated trades.
+    ''' trade month. The button reuses them when a period bound is left blank. With no dated
+    ''' trades 最小日 stays at Date.MaxValue, so that a period starting at it is empty.
     ''' </summary>
-    Dim 最小日 As Date
+    Dim 最小日 As Date = Date.MaxValue
     Dim 最大日 As Date
 
     Private Sub frmDayComp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -213,6 +213,7 @@ Public Class frmDayComp
                 If 総売額 / 総買額 > 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Blue
             Else
                 txt回収率計.Text = CStr(0)
+                Me.txt回収率計.ForeColor = System.Drawing.Color.Black
             End If
             txt勝敗計.Text = 勝ち & "勝" & 負け & "敗" & 計 & "分"
             cnt += 1
@@ -351,6 +352,7 @@ Public Class frmDayComp
 
             'データテーブルでの表示スタイルにDataGridのテーブルスタイルを設定()
             Me.dbgDayComp.TableStyles.Add(Grid_TableStyle)
+            Grid_TableStyle = Nothing
             'データグリッドの上部タイトルの背景色()
             Me.dbgDayComp.CaptionBackColor = System.Drawing.Color.FromArgb(CType(&H99, Byte), CType(&HCC, Byte), CType(&HCC, Byte))
         Catch oExcept As Exception
@@ -482,8 +484,9 @@ Public Class frmDayComp
             Me.ProgressBar1.Visible = True
             Me.ProgressBar1.Minimum = 0
             ' cnt runs from 0 to the day difference, and the value is set before cnt is
-            ' incremented. A 31-day period therefore gives Maximum 30 and values 0 to 30.
-            Me.ProgressBar1.Maximum = CInt(DateDiff(DateInterval.Day, 期間自, 期間至))
+            ' incremented. A 31-day period therefore gives Maximum 30 and values 0 to 30; an empty
+            ' period (期間至 before 期間自) gives 0.
+            Me.ProgressBar1.Maximum = Math.Max(0, CInt(DateDiff(DateInterval.Day, 期間自, 期間至)))
             Me.ProgressBar1.Value = 0
 
             cn = clsAccessData.getSqlConn()

@@ -271,6 +271,7 @@ Public Class frmHaiZeiSet
             gridColumn1 = Nothing
             '
             dbgJouZei.TableStyles.Add(gridTableStyle)
+            gridTableStyle = Nothing
             dbgJouZei.CaptionBackColor = Color.FromArgb(CType(CType(153, Byte), Integer), CType(CType(204, Byte), Integer), CType(CType(204, Byte), Integer))
         Catch excpt As Exception
             MessageBox.Show(excpt.Message)

@@ -773,6 +773,7 @@ Public Class frmInputHai
 
             'dbgJouZeiの更新
             dbgJouZei.TableStyles.Add(myTableStyle)
+            myTableStyle = Nothing
 
             'dbgJouZeiのプロパティの設定
             dbgJouZei.CaptionBackColor = Color.FromArgb(CType(153, Byte), CType(204, Byte), CType(204, Byte))
@@ -1022,7 +1023,7 @@ Public Class frmInputHai
                         fRate = dr("旧税率")
                     End If
 
-                    ｆx.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (fRate / 100)
+                    ｆx.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (CDec(fRate) / 100)
                     ｆx.pl桁数 = 0
                     ｆx.pl端数処理 = 1
                     ｆx.端数処理()
@@ -1052,7 +1053,7 @@ Public Class frmInputHai
                             fRate = dr("旧税率")
                         End If
 
-                        ｆx.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (fRate / 100)
+                        ｆx.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (CDec(fRate) / 100)
                         ｆx.pl桁数 = 0
                         ｆx.pl端数処理 = 1
                         ｆx.端数処理()

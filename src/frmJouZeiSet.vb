@@ -343,6 +343,7 @@ Partial Public Class frmJouZeiSet
             End With
 
             dbgJouZei.TableStyles.Add(ts)
+            ts = Nothing
 
             dbgJouZei.CaptionBackColor = Color.FromArgb(153, 204, 204)
 

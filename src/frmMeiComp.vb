@@ -104,7 +104,7 @@ Public Class frmMeiComp
             ' becomes 0.
             strSQL = strSQL & "First(IIf([配当金の合計] Is Not Null,[配当金の合計],0)) AS 配当金合計, "
             strSQL = strSQL & "Min(IIf([区分]=0,[売買データ].[単価])) AS 最小取得単価, "
-            strSQL = strSQL & "Min(IIf([区分]=1,[売買データ].[単価])) AS 最大譲渡単価, "
+            strSQL = strSQL & "Max(IIf([区分]=1,[売買データ].[単価])) AS 最大譲渡単価, "
             strSQL = strSQL & "First(IIf([Q_銘柄別勝敗].[銘柄コード] Is Not Null,[勝ち] & ""勝"" & [負け] & ""敗"" & [引分] & ""分"","" "")) AS 勝敗, "
             ' With no else branch the rate is Null when total cost is 0, and the grid shows it as
             ' 0. For example, 50,000 profit on 1,000,000 cost gives 0.05, shown as 5.0%.
@@ -186,6 +186,7 @@ Public Class frmMeiComp
             Else
 
                 txt回収率計.Text = 0
+                txt回収率計.ForeColor = Color.Black
 
             End If
 
@@ -349,6 +350,7 @@ Public Class frmMeiComp
             oColumnStyle = Nothing
 
             dbgMeiComp.TableStyles.Add(oDataGridTableStyle)
+            oDataGridTableStyle = Nothing
             dbgMeiComp.CaptionBackColor = Color.FromArgb(153, 204, 204)
 
         Catch oExcept As Exception
@@ -410,8 +412,8 @@ Public Class frmMeiComp
     End Sub
 
     Private Sub chk現保有銘柄_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chk現保有銘柄.Click
-        ' Reruns with the current dates; the checks in btn集計_Click are not applied on this path.
-        Call FilterMake()
+        ' Reruns with the current dates, through the same checks as btn集計_Click.
+        Call btn集計_Click(sender, e)
     End Sub
 
     Private Sub txt期間自_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt期間自.LostFocus

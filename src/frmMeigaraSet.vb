@@ -359,6 +359,7 @@ Public Class frmMeigaraSet
 
             'DbGridにスタイルマップを設定
             Me.dbgJouZei.TableStyles.Add(JyoDgTableStyle)
+            JyoDgTableStyle = Nothing
             Me.dbgJouZei.CaptionBackColor = Color.FromArgb(153, 204, 204)
 
         Catch ex As Exception
@@ -466,8 +467,8 @@ Public Class frmMeigaraSet
             '入力データと同一データを検索（同一データが存在すればエラーを返す）
             c_row = JyoSet.Tables("銘柄マスタ").Rows.Find(aftDt)
 
-            ' A non-Nothing result means some row already holds the proposed code.
-            If Not IsNothing(c_row) Then
+            ' A row found other than the one being edited already holds the proposed code.
+            If Not IsNothing(c_row) AndAlso c_row IsNot e.Row Then
                 MessageBox.Show("既に登録されています。", "銘柄マスタ")
                 ' Throwing from ColumnChanging aborts the change, so the duplicate code is never
                 ' stored in the row.

@@ -10,9 +10,10 @@ Public Class frmMonthComp
 
     ''' <summary>
     ''' Set by Load to the first day of the earliest and latest trade months. btn集計_Click falls back
-    ''' on them when a bound is left blank.
+    ''' on them when a bound is left blank. With no dated trades 最小日 stays at Date.MaxValue, so
+    ''' that a period starting at it is empty.
     ''' </summary>
-    Dim 最小日 As Date
+    Dim 最小日 As Date = Date.MaxValue
     Dim 最大日 As Date
 
     Public Sub New()
@@ -35,7 +36,7 @@ Public Class frmMonthComp
             strSQL = "SELECT 売買データ.* FROM 売買データ;"
             ds売買データ = clsAccessData.selectBySQL(strSQL, "売買データ")
             Cursor = Cursors.WaitCursor
-            ' With no dated trades, 最小日 and 最大日 keep their default value and no calendar rows are
+            ' With no dated trades, 最小日 and 最大日 keep their first values and no calendar rows are
             ' built here.
             If ds売買データ.Tables("売買データ").Rows.Count <> 0 Then
                 '最小年月を求める
@@ -217,6 +218,7 @@ Public Class frmMonthComp
             Else
                 ' With no cost basis the rate shows a bare 0 rather than a percentage.
                 txt回収率計.Text = CType(0, String)
+                txt回収率計.ForeColor = Color.Black
             End If
 
             txt勝敗計.Text = CType(勝ち, String) & "勝" & CType(負け, String) & "敗" & CType(分け, String) & "分"
@@ -349,6 +351,7 @@ Public Class frmMonthComp
             txt1 = Nothing
 
             dbgMonthComp.TableStyles.Add(tblStyle)
+            tblStyle = Nothing
             dbgMonthComp.CaptionBackColor = Color.FromArgb(153, 204, 204)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -477,8 +480,8 @@ Public Class frmMonthComp
             ProgressBar1.Visible = True
             ProgressBar1.Minimum = 0
             ' For a range from January to March, Maximum is 2. The loop adds 3 rows with i going 0
-            ' to 2, so Value never passes Maximum.
-            ProgressBar1.Maximum = CType(DateDiff(DateInterval.Month, 期間自, 期間至), Integer)
+            ' to 2, so Value never passes Maximum. An empty range (期間至 before 期間自) gives 0.
+            ProgressBar1.Maximum = Math.Max(0, CType(DateDiff(DateInterval.Month, 期間自, 期間至), Integer))
             ProgressBar1.Value = 0
 
             cn = clsAccessData.getSqlConn()

@@ -155,6 +155,7 @@ Public Class frmToriHistory
 
             ' テーブルスタイルの追加
             dbgToriHistory.TableStyles.Add(tStyle)
+            tStyle = Nothing
 
             dbgToriHistory.CaptionBackColor = Color.FromArgb(153, 204, 204)
         Catch ex As Exception

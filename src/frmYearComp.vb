@@ -2,10 +2,10 @@ Public Class frmYearComp
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Set on load from the earliest and latest 約定日. They keep the default Date value when no 約定日
-    ''' is found, and are reused when a range end is left blank.
+    ''' Set on load from the earliest and latest 約定日, and reused when a range end is left blank.
+    ''' When no 約定日 is found, 最小日 stays at Date.MaxValue, so that a range starting at it is empty.
     ''' </summary>
-    Dim 最小日 As Date
+    Dim 最小日 As Date = Date.MaxValue
     Dim 最大日 As Date
 
     Private Sub frmYearComp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -245,6 +245,7 @@ Public Class frmYearComp
                 End If
             Else
                 txt回収率計.Text = CStr(0)
+                txt回収率計.ForeColor = Color.Black
             End If
 
             txt勝敗計.Text = CStr(勝ち) & "勝" & CStr(負け) & "敗" & CStr(分け) & "分"
@@ -389,6 +390,7 @@ Public Class frmYearComp
             wobjTextBoxColumn = Nothing
 
             dbgYearComp.TableStyles.Add(wobjDataGridTableStyle1)
+            wobjDataGridTableStyle1 = Nothing
 
             dbgYearComp.CaptionBackColor = Color.FromArgb(CType(153, Integer), CType(204, Integer), CType(204, Integer))
 
@@ -504,8 +506,8 @@ Public Class frmYearComp
             ProgressBar1.Minimum = 0
             ' Maximum counts months while Value advances once per year. From 2019 to 2021 that is
             ' 24 against values 0 to 2, so Value never passes Maximum. For a single year both are
-            ' 0.
-            ProgressBar1.Maximum = CInt(DateDiff(DateInterval.Month, 期間自, 期間至))
+            ' 0, and for an empty range (期間至 before 期間自) Maximum is 0.
+            ProgressBar1.Maximum = Math.Max(0, CInt(DateDiff(DateInterval.Month, 期間自, 期間至)))
             ProgressBar1.Value = 0
 
             objSQLConn = getSqlConn()

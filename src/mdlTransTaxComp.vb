@@ -41,7 +41,7 @@ Module mdlTransTaxComp
                         a所得税率 = CSng(objdr("旧税率"))
                     End If
                     '計算
-                    objFrac.pl数値 = (CSng(譲渡損益) * (a所得税率 / 100))
+                    objFrac.pl数値 = (譲渡損益 * (CDec(a所得税率) / 100))
                     ' Rates are percentages. A gain of 100000 at rate 15 gives 15000, then rounded
                     ' to 0 decimals with mode 1.
                     objFrac.pl桁数 = 0
@@ -71,7 +71,7 @@ Module mdlTransTaxComp
                             '旧税率
                             a住民税率 = CSng(objdr("旧税率"))
                         End If
-                        objFrac.pl数値 = (CSng(譲渡損益) * (a住民税率 / 100))
+                        objFrac.pl数値 = (譲渡損益 * (CDec(a住民税率) / 100))
                         objFrac.pl桁数 = 0
                         objFrac.pl端数処理 = 1
                         objFrac.端数処理()

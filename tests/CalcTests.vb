@@ -43,6 +43,8 @@ Public Class CalcTests
             Assert.Equal({7000D, 3000D}, {income, resident})
             TransTaxComp(#6/3/2024#, -100000D, income, resident)
             Assert.Equal({0D, 0D}, {income, resident})
+            TransTaxComp(#6/3/2024#, 123456789D, income, resident)
+            Assert.Equal({18518518D, 6172839D}, {income, resident})
         End Using
     End Sub
 

@@ -30,6 +30,8 @@ Public Class DividendTests
             f = ui.Open(Of frmInputHai)()
             Assert.Equal(8001D, CDec(f.dbgJouZei(1, 6)))
             Assert.Equal(#6/3/2024#, f.dbgJouZei(1, 0))
+            EnterDividend(f, 2, #6/4/2024#, "7203", 123456789D)
+            Assert.Equal({18518518D, 6172839D}, {CDec(f.dbgJouZei(2, 4)), CDec(f.dbgJouZei(2, 5))})
             Assert.Empty(ui.Messages)
         End Using
     End Sub

@@ -42,6 +42,11 @@ Public Class ReportTests
             f.btn集計.PerformClick()
             Assert.Contains(ui.Messages, Function(m) m.Contains("期間自より大きい日付を入力してください。"))
             Assert.Equal(31, RowCount(f.dbgDayComp))
+
+            f.txt期間自.Text = ""
+            f.txt期間至.Text = "2024/05/31"
+            f.btn集計.PerformClick()
+            Assert.Equal(0, RowCount(f.dbgDayComp))
         End Using
     End Sub
 
@@ -63,14 +68,25 @@ Public Class ReportTests
             Assert.Equal(2, RowCount(f.dbgMonthComp))
             Assert.Equal({#7/1/2024#, #8/1/2024#}, {f.dbgMonthComp(0, 0), f.dbgMonthComp(1, 0)})
             AssertTotals(f, "22,320", "151,050", "14.8%")
+
+            f.txt期間自.Text = ""
+            f.txt期間至.Text = "2024/05/31"
+            f.btn集計.PerformClick()
+            Assert.Equal(0, RowCount(f.dbgMonthComp))
         End Using
     End Sub
 
     <Fact>
     Public Sub YearlyReportMovesItsPeriodByAYear()
         Using ui As New Ui
-            TradeTests.EnterTrades(ui)
             Dim f As frmYearComp = ui.Open(Of frmYearComp)()
+            f.txt期間自.Text = ""
+            f.btn集計.PerformClick()
+            Assert.Equal(0, RowCount(f.dbgYearComp))
+            f.Close()
+
+            TradeTests.EnterTrades(ui)
+            f = ui.Open(Of frmYearComp)()
             Assert.Equal(1, RowCount(f.dbgYearComp))
             Assert.Equal({"2024年", "2024年"}, {f.txt期間自.Text, f.txt期間至.Text})
             Assert.Equal({300, 100}, {f.dbgYearComp(0, 1), f.dbgYearComp(0, 2)})
@@ -89,6 +105,11 @@ Public Class ReportTests
             f.txt期間至.Text = ""
             f.btn集計.PerformClick()
             Assert.Contains(ui.Messages, Function(m) m.StartsWith("年別損益集計") AndAlso m.Contains("至日付を入力してください。"))
+
+            f.txt期間自.Text = ""
+            f.txt期間至.Text = "2023年"
+            f.btn集計.PerformClick()
+            Assert.Equal(0, RowCount(f.dbgYearComp))
         End Using
     End Sub
 
@@ -119,6 +140,11 @@ Public Class ReportTests
             f.btn集計.PerformClick()
             Assert.Equal(1, RowCount(f.dbgMeiComp))
             Assert.Equal({"22,320", "8,000"}, {f.txt損益計.Text, f.txt配当金計.Text})
+
+            f.txt期間至.Text = ""
+            Ui.Click(f.chk現保有銘柄)
+            Assert.Contains(ui.Messages, Function(m) m.Contains("至日付を入力してください。"))
+            Assert.Equal(1, RowCount(f.dbgMeiComp))
         End Using
     End Sub
 

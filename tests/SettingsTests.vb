@@ -5,6 +5,8 @@ Public Class SettingsTests
     Public Sub SecurityMasterRefusesADuplicateCodeAndInTheTrialStateItsChanges()
         Using ui As New Ui
             Dim f As frmMeigaraSet = ui.Open(Of frmMeigaraSet)()
+            Ui.SetCell(f.dbgJouZei, 0, 0, f.dbgJouZei(0, 0))
+            Assert.Empty(ui.Messages)
             f.btnNew.PerformClick()
             Ui.Pump()
             Assert.Equal(5, f.dbgJouZei.CurrentCell.RowNumber)
