@@ -53,7 +53,7 @@ Public Class frmDayComp
                     ' trade. Column index 2 is read, so this depends on the column order of 売買データ.
                     If Not IsDBNull(dv.Item(0).Item(2)) Then
                         一時日付 = CType(dv.Item(0).Item(2), Date)
-                        最小日 = DateValue(DatePart(DateInterval.Year, 一時日付, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) & "/" & DatePart(DateInterval.Month, 一時日付, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) & "/01")
+                        最小日 = DateValue(DatePart(DateInterval.Year, 一時日付) & "/" & DatePart(DateInterval.Month, 一時日付) & "/01")
                         ' The start is never earlier than 1950/1/1, whatever the earliest trade
                         ' date is.
                         If 最小日 < CType("1950/1/1", Date) Then 最小日 = CType("1950/1/1", Date)
@@ -63,7 +63,7 @@ Public Class frmDayComp
                     dv = New DataView(ds.Tables("売買データ"), "約定日 IS Not NUll", "約定日 DESC", DataViewRowState.CurrentRows)
                     If Not IsDBNull(dv.Item(0).Item(2)) Then
                         一時日付 = CType(dv.Item(0).Item(2), Date)
-                        最大日 = DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Month, 1, DateValue(DatePart(DateInterval.Year, 一時日付, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) & "/" & DatePart(DateInterval.Month, 一時日付, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) & "/01")))
+                        最大日 = DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Month, 1, DateValue(DatePart(DateInterval.Year, 一時日付) & "/" & DatePart(DateInterval.Month, 一時日付) & "/01")))
                     End If
                     cnt = CType(カレンダテーブル生成_日(最小日, 最大日), Integer)
                 End If
