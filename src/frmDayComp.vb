@@ -30,7 +30,6 @@ Public Class frmDayComp
         Dim ds As DataSet
         Dim dv As DataView
         Dim sqlstr As String
-        Dim cnt As Integer
 
         Try
             'カレンダテーブルを削除
@@ -65,7 +64,7 @@ Public Class frmDayComp
                         一時日付 = CType(dv.Item(0).Item(2), Date)
                         最大日 = DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Month, 1, DateValue(DatePart(DateInterval.Year, 一時日付) & "/" & DatePart(DateInterval.Month, 一時日付) & "/01")))
                     End If
-                    cnt = CType(カレンダテーブル生成_日(最小日, 最大日), Integer)
+                    カレンダテーブル生成_日(最小日, 最大日)
                 End If
             End If
             Set_DataGridTableStyle()

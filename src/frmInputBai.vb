@@ -774,8 +774,6 @@ Public Class frmInputBai
 
     Private Sub lstMei_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstMei.Click
 
-        Dim CurRow As Decimal
-
         Try
             ' Rebuilds both views. A code entry filters on its first 4 characters; index 0 shows
             ' all rows. Both views keep the 区分 split and the 約定日, ID order.
@@ -1317,9 +1315,6 @@ Public Class frmInputBai
     ''' 1,050, 約定金額 is 180,000 and 受渡金額 is 180,000 − 1,050 = 178,950.
     ''' </summary>
     Private Function 約定受渡金額算出(ByRef iRow As Long)
-
-        Dim decDaika As Decimal
-        Dim decRieki As Decimal
 
         Try
 

@@ -25,7 +25,6 @@ Public Class frmMonthComp
         Dim ds売買データ As DataSet
         Dim DV As DataView
         Dim strSQL As String
-        Dim row_cnt As Integer
         Dim 最小年, 最小月, 最大年, 最大月 As Integer
         Dim 最小, 最大 As Date
         Try
@@ -62,7 +61,7 @@ Public Class frmMonthComp
                         最大月 = DatePart(DateInterval.Month, 最大)
                         最大日 = DateValue(最大年 & "/" & 最大月 & "/01")
                     End If
-                    row_cnt = CInt(カレンダテーブル生成_月(最小日, 最大日))
+                    カレンダテーブル生成_月(最小日, 最大日)
                 End If
             End If
             Set_DataGridTableStyle()

@@ -46,9 +46,6 @@ Module mdlGetPriceComp
         Dim lngBuyCount As Long
         Dim strBefore As String
 
-        Dim objcn As New OleDb.OleDbConnection
-        Dim objcm As New OleDb.OleDbCommand
-
         Try
             ' Buys and sales of one code in trade date, then ID, order. The order matters, because
             ' each sale closes the buying period before it.

@@ -11,7 +11,6 @@ Module mdlSonReComp
         Try
             Dim dvStock As DataView
             Dim lngLoopCount As Long
-            Dim Ret As Integer
             Dim tempSho As Decimal
             Dim tempChu As Decimal
 
@@ -27,7 +26,7 @@ Module mdlSonReComp
                     If bZei = True Then
                         ' The DataView writes into the DataSet's own rows, so the caller's data
                         ' changes.
-                        Ret = TransTaxComp(CDate(dvStock(lngLoopCount)("約定日")), CDec(dvStock(lngLoopCount)("譲渡損益")), tempSho, tempChu)
+                        TransTaxComp(CDate(dvStock(lngLoopCount)("約定日")), CDec(dvStock(lngLoopCount)("譲渡損益")), tempSho, tempChu)
                         dvStock(lngLoopCount)("所得税") = tempSho
                         dvStock(lngLoopCount)("住民税") = tempChu
                     Else
