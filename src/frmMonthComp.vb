@@ -204,14 +204,14 @@ Public Class frmMonthComp
             If 取得価額の合計 <> 0 Then
                 ' The overall rate is total profit over total cost, not an average of the monthly
                 ' rates. For example, 50,000 / 1,000,000 shows 5.0%.
-                txt回収率計.Text = Format(CType(実損益 / 取得価額の合計, Decimal), "0.0%")
-                If CType(実損益 / 取得価額の合計, Decimal) < 0 Then
+                txt回収率計.Text = Format(実損益 / 取得価額の合計, "0.0%")
+                If 実損益 / 取得価額の合計 < 0 Then
                     txt回収率計.ForeColor = Color.Red
                 End If
-                If CType(実損益 / 取得価額の合計, Decimal) = 0 Then
+                If 実損益 / 取得価額の合計 = 0 Then
                     txt回収率計.ForeColor = Color.Black
                 End If
-                If CType(実損益 / 取得価額の合計, Decimal) > 0 Then
+                If 実損益 / 取得価額の合計 > 0 Then
                     txt回収率計.ForeColor = Color.Blue
                 End If
             Else

@@ -269,8 +269,8 @@ Public Class frmYearComp
 
         Try
             wobjDataGridTableStyle1.MappingName = "Q_年別損益集計"
-            wobjDataGridTableStyle1.HeaderBackColor = Color.FromArgb(CType(153, Integer), CType(204, Integer), CType(204, Integer))
-            wobjDataGridTableStyle1.HeaderForeColor = Color.FromArgb(CType(0, Integer), CType(0, Integer), CType(255, Integer))
+            wobjDataGridTableStyle1.HeaderBackColor = Color.FromArgb(153, 204, 204)
+            wobjDataGridTableStyle1.HeaderForeColor = Color.FromArgb(0, 0, 255)
 
             '1.日付
             wobjTextBoxColumn = New System.Windows.Forms.DataGridTextBoxColumn
@@ -314,7 +314,7 @@ Public Class frmYearComp
             wobjMyColorColumn.Width = 100
             wobjMyColorColumn.NullText = CStr(0)
             '色設定
-            wobjMyColorColumn.ColBackColor = Color.FromArgb(CType(202, Integer), CType(255, Integer), CType(202, Integer))
+            wobjMyColorColumn.ColBackColor = Color.FromArgb(202, 255, 202)
 
             wobjDataGridTableStyle1.GridColumnStyles.Add(wobjMyColorColumn)
             wobjMyColorColumn = Nothing
@@ -392,7 +392,7 @@ Public Class frmYearComp
             dbgYearComp.TableStyles.Add(wobjDataGridTableStyle1)
             wobjDataGridTableStyle1 = Nothing
 
-            dbgYearComp.CaptionBackColor = Color.FromArgb(CType(153, Integer), CType(204, Integer), CType(204, Integer))
+            dbgYearComp.CaptionBackColor = Color.FromArgb(153, 204, 204)
 
         Catch Ex As Exception
             MessageBox.Show(Ex.Message)
