@@ -90,11 +90,11 @@ Public Class frmDayComp
     ''' Maximum = 5.
     ''' </summary>
     Private Function FilterMake()
-        Dim 総買額 As Decimal
-        Dim 総売額 As Decimal
+        Dim 取得価額計 As Decimal
+        Dim 損益計 As Decimal
         Dim 勝ち As Long
         Dim 負け As Long
-        Dim 計 As Long
+        Dim 分け As Long
         Dim i As Long
         Dim ds As DataSet
 
@@ -187,34 +187,34 @@ Public Class frmDayComp
             '合計の算出
             Dim 一覧数 As Long = Me.BindingContext(ds, "Q_日別損益集計").Count - 1
             ' The column indexes follow the order in which Set_DataGridTableStyle adds columns.
-            ' Index 3 is 損益 (into 総売額), 4 is 取得価額 (into 総買額), 5 is 勝ち, 6 is 負け and 7 is 分け (into
-            ' 計). Reordering the columns changes these totals. Null cells are skipped.
+            ' Index 3 is 損益 (into 損益計), 4 is 取得価額 (into 取得価額計), and 5, 6 and 7 are 勝ち, 負け and
+            ' 分け. Reordering the columns changes these totals. Null cells are skipped.
             For i = 0 To 一覧数
-                If Not IsDBNull(dbgDayComp.Item(i, 3)) Then 総売額 += dbgDayComp.Item(i, 3)
-                If Not IsDBNull(dbgDayComp.Item(i, 4)) Then 総買額 += dbgDayComp.Item(i, 4)
+                If Not IsDBNull(dbgDayComp.Item(i, 3)) Then 損益計 += dbgDayComp.Item(i, 3)
+                If Not IsDBNull(dbgDayComp.Item(i, 4)) Then 取得価額計 += dbgDayComp.Item(i, 4)
                 If Not IsDBNull(dbgDayComp.Item(i, 5)) Then 勝ち += dbgDayComp.Item(i, 5)
                 If Not IsDBNull(dbgDayComp.Item(i, 6)) Then 負け += dbgDayComp.Item(i, 6)
-                If Not IsDBNull(dbgDayComp.Item(i, 7)) Then 計 += dbgDayComp.Item(i, 7)
+                If Not IsDBNull(dbgDayComp.Item(i, 7)) Then 分け += dbgDayComp.Item(i, 7)
             Next
 
-            txt損益計.Text = Format(総売額, "#,##0")
-            If 総売額 < 0 Then Me.txt損益計.ForeColor = System.Drawing.Color.Red
-            If 総売額 = 0 Then Me.txt損益計.ForeColor = System.Drawing.Color.Black
-            If 総売額 > 0 Then Me.txt損益計.ForeColor = System.Drawing.Color.Blue
+            txt損益計.Text = Format(損益計, "#,##0")
+            If 損益計 < 0 Then Me.txt損益計.ForeColor = System.Drawing.Color.Red
+            If 損益計 = 0 Then Me.txt損益計.ForeColor = System.Drawing.Color.Black
+            If 損益計 > 0 Then Me.txt損益計.ForeColor = System.Drawing.Color.Blue
 
-            txt取得価額計.Text = Format(総買額, "#,##0")
-            ' Format "0.0%" multiplies by 100, so 総売額 50,000 over 総買額 1,000,000 shows "5.0%". When
-            ' 総買額 is zero the ratio is not computed and "0" is shown.
-            If 総買額 <> 0 Then
-                txt回収率計.Text = Format(総売額 / 総買額, "0.0%")
-                If 総売額 / 総買額 < 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Red
-                If 総売額 / 総買額 = 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Black
-                If 総売額 / 総買額 > 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Blue
+            txt取得価額計.Text = Format(取得価額計, "#,##0")
+            ' Format "0.0%" multiplies by 100, so 損益計 50,000 over 取得価額計 1,000,000 shows "5.0%". When
+            ' 取得価額計 is zero the ratio is not computed and "0" is shown.
+            If 取得価額計 <> 0 Then
+                txt回収率計.Text = Format(損益計 / 取得価額計, "0.0%")
+                If 損益計 / 取得価額計 < 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Red
+                If 損益計 / 取得価額計 = 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Black
+                If 損益計 / 取得価額計 > 0 Then Me.txt回収率計.ForeColor = System.Drawing.Color.Blue
             Else
                 txt回収率計.Text = CStr(0)
                 Me.txt回収率計.ForeColor = System.Drawing.Color.Black
             End If
-            txt勝敗計.Text = 勝ち & "勝" & 負け & "敗" & 計 & "分"
+            txt勝敗計.Text = 勝ち & "勝" & 負け & "敗" & 分け & "分"
             cnt += 1
             Me.ProgressBar1.Value = cnt
 

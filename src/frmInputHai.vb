@@ -994,7 +994,7 @@ Public Class frmInputHai
         Dim dc As System.Data.OleDb.OleDbConnection = New OleDb.OleDbConnection
         Dim cm As OleDbCommand = New OleDbCommand
         Dim dr As OleDbDataReader
-        Dim ｆx As New clsFraction
+        Dim objFrac As New clsFraction
         Dim fRate As Single
         Dim dtyoFrom As Date
 
@@ -1013,7 +1013,7 @@ Public Class frmInputHai
                 ' 0 in the Else branch. Taxes typed by hand are therefore overwritten every time
                 ' the dividend cell is validated.
                 If bZeiComp = True And Not IsDBNull(dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 0)) Then ' 配当日
-                    ｆx = New clsFraction
+                    objFrac = New clsFraction
 
                     dtyoFrom = dr("適用年月日")
 
@@ -1023,11 +1023,11 @@ Public Class frmInputHai
                         fRate = dr("旧税率")
                     End If
 
-                    ｆx.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (CDec(fRate) / 100)
-                    ｆx.pl桁数 = 0
-                    ｆx.pl端数処理 = 1
-                    ｆx.端数処理()
-                    dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 4) = ｆx.pg結果
+                    objFrac.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (CDec(fRate) / 100)
+                    objFrac.pl桁数 = 0
+                    objFrac.pl端数処理 = 1
+                    objFrac.端数処理()
+                    dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 4) = objFrac.pg結果
                     ' The first reader must be closed before the second ExecuteReader, because
                     ' this connection allows only one open reader at a time.
                     If Not dr Is Nothing Then
@@ -1053,12 +1053,12 @@ Public Class frmInputHai
                             fRate = dr("旧税率")
                         End If
 
-                        ｆx.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (CDec(fRate) / 100)
-                        ｆx.pl桁数 = 0
-                        ｆx.pl端数処理 = 1
-                        ｆx.端数処理()
-                        dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 5) = ｆx.pg結果
-                        ｆx = Nothing
+                        objFrac.pl数値 = dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 3) * (CDec(fRate) / 100)
+                        objFrac.pl桁数 = 0
+                        objFrac.pl端数処理 = 1
+                        objFrac.端数処理()
+                        dbgJouZei.Item(dbgJouZei.CurrentCell.RowNumber, 5) = objFrac.pg結果
+                        objFrac = Nothing
                     Else
                         ' A missing category 2 row zeroes only the resident tax, and the income
                         ' tax just computed is kept.
@@ -1089,8 +1089,8 @@ Public Class frmInputHai
             If Not dc Is Nothing Then
                 dc.Close()
             End If
-            If Not ｆx Is Nothing Then
-                ｆx = Nothing
+            If Not objFrac Is Nothing Then
+                objFrac = Nothing
             End If
         End Try
     End Function

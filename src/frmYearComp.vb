@@ -9,7 +9,7 @@ Public Class frmYearComp
     Dim 最大日 As Date
 
     Private Sub frmYearComp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim objDS As DataView = Nothing
+        Dim objDV As DataView = Nothing
         Dim objData1 As DataSet = Nothing
         Dim strSQL As String = Nothing
 
@@ -26,10 +26,10 @@ Public Class frmYearComp
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
             If objData1.Tables("売買データ").Rows.Count <> 0 Then
                 '最大最小日付取得
-                objDS = New DataView(objData1.Tables("売買データ"), "約定日 IS Not NUll", "約定日", DataViewRowState.CurrentRows)
-                If objDS.Count <> 0 Then
-                    If IsDBNull(objDS.Item(0).Item(2)) = False Then
-                        最小日 = CDate(objDS.Item(0).Item(2))
+                objDV = New DataView(objData1.Tables("売買データ"), "約定日 IS Not NUll", "約定日", DataViewRowState.CurrentRows)
+                If objDV.Count <> 0 Then
+                    If IsDBNull(objDV.Item(0).Item(2)) = False Then
+                        最小日 = CDate(objDV.Item(0).Item(2))
                         最小日 = DateValue(CStr(DatePart(DateInterval.Year, 最小日)) & "/01/01")
                         ' Years before 1950 are clamped to 1950/1/1, so the generated calendar
                         ' never starts earlier.
@@ -40,9 +40,9 @@ Public Class frmYearComp
 
                     ' Descending order puts the latest 約定日 first. This view holds the same rows as
                     ' the ascending one, so Item(0) exists.
-                    objDS = New DataView(objData1.Tables("売買データ"), "約定日 IS Not NUll", "約定日 DESC", DataViewRowState.CurrentRows)
-                    If IsDBNull(objDS.Item(0).Item(2)) = False Then
-                        最大日 = CDate(objDS.Item(0).Item(2))
+                    objDV = New DataView(objData1.Tables("売買データ"), "約定日 IS Not NUll", "約定日 DESC", DataViewRowState.CurrentRows)
+                    If IsDBNull(objDV.Item(0).Item(2)) = False Then
+                        最大日 = CDate(objDV.Item(0).Item(2))
                         最大日 = DateValue(CStr(DatePart(DateInterval.Year, 最大日)) & "/01/01")
                     End If
 
@@ -75,8 +75,8 @@ Public Class frmYearComp
             MessageBox.Show(Ex.Message)
             Throw New Exception(Ex.ToString)
         Finally
-            If objDS IsNot Nothing Then
-                objDS.Dispose()
+            If objDV IsNot Nothing Then
+                objDV.Dispose()
             End If
             If objData1 IsNot Nothing Then
                 objData1.Dispose()
